@@ -1,0 +1,4 @@
+Partial Public Class MenuPage
+    Inherits System.Windows.Forms.Form
+
+End Class
