@@ -22,9 +22,9 @@ Partial Public Class MenuPage
         Dim DataTypeList As ArrayList
         Dim ValDataList As ArrayList
         Try
-            ' Validate.fso1 is shared with Validate. A fresh object is set on every click before
+            ' ReturnForm52B.Validate.fso1 is shared with Validate. A fresh object is set on every click before
             ' the folder checks below use it.
-            Validate.fso1 = New Scripting.FileSystemObject
+            ReturnForm52B.Validate.fso1 = New Scripting.FileSystemObject
             ' Only the file name is compared, upper-cased, so any folder and any letter case pass.
             ' The output folders below are made next to this file.
             If (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") And (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") Then
@@ -34,22 +34,22 @@ Partial Public Class MenuPage
 
             ' Each folder is made only when absent, so repeat clicks reuse the same Form52BErrors,
             ' XML and ZIP folders.
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
 
             ' This check runs before dt is cleared, so a rejected workbook leaves the previously
             ' loaded sheet in dt. The 5 equals the number of column rules added below for this
             ' sheet.
-            If Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_7", 5) = False Then
+            If ReturnForm52B.Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_7", 5) = False Then
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxreturns.example"
                 lblerr.Visible = True
@@ -104,7 +104,7 @@ Partial Public Class MenuPage
 
             ' The last argument is the workbook's folder. The messages below point to
             ' Form52BErrors and XML beneath that same folder.
-            If Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_7", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
+            If ReturnForm52B.Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_7", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
                 lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Visible = True
@@ -142,26 +142,26 @@ Partial Public Class MenuPage
         Dim DataTypeList As ArrayList
         Dim ValDataList As ArrayList
         Try
-            Validate.fso1 = New Scripting.FileSystemObject
+            ReturnForm52B.Validate.fso1 = New Scripting.FileSystemObject
             If (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") And (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") Then
                 MsgBox("Sorry, Incorrect file selected", MsgBoxStyle.Critical, "File not correct")
                 Exit Sub
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
 
             ' The 6 equals the number of column rules added below; change both together.
-            If Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_8", 6) = False Then
+            If ReturnForm52B.Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_8", 6) = False Then
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxreturns.example"
                 lblerr.Visible = True
@@ -219,7 +219,7 @@ Partial Public Class MenuPage
 
             ' Same folder contract as the other annexures: the error file goes under
             ' Form52BErrors, the XML under XML.
-            If Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_8", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
+            If ReturnForm52B.Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_8", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
                 lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Visible = True
@@ -253,26 +253,26 @@ Partial Public Class MenuPage
         Dim DataTypeList As ArrayList
         Dim ValDataList As ArrayList
         Try
-            Validate.fso1 = New Scripting.FileSystemObject
+            ReturnForm52B.Validate.fso1 = New Scripting.FileSystemObject
             If (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") And (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") Then
                 MsgBox("Sorry, Incorrect file selected", MsgBoxStyle.Critical, "File not correct")
                 Exit Sub
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
 
             ' The 7 equals the number of column rules added below; change both together.
-            If Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_9", 7) = False Then
+            If ReturnForm52B.Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_9", 7) = False Then
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxreturns.example"
                 lblerr.Visible = True
@@ -329,7 +329,7 @@ Partial Public Class MenuPage
             End If
 
 
-            If Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_9", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
+            If ReturnForm52B.Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_9", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
                 lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Visible = True
@@ -364,26 +364,26 @@ Partial Public Class MenuPage
         Dim DataTypeList As ArrayList
         Dim ValDataList As ArrayList
         Try
-            Validate.fso1 = New Scripting.FileSystemObject
+            ReturnForm52B.Validate.fso1 = New Scripting.FileSystemObject
             If (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") And (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") Then
                 MsgBox("Sorry, Incorrect file selected", MsgBoxStyle.Critical, "File not correct")
                 Exit Sub
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
 
             ' The 5 equals the number of column rules added below; change both together.
-            If Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_10", 5) = False Then
+            If ReturnForm52B.Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_10", 5) = False Then
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxreturns.example"
                 lblerr.Visible = True
@@ -434,7 +434,7 @@ Partial Public Class MenuPage
             End If
 
 
-            If Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_10", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
+            If ReturnForm52B.Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_10", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
                 lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Visible = True
@@ -469,26 +469,26 @@ Partial Public Class MenuPage
         Dim DataTypeList As ArrayList
         Dim ValDataList As ArrayList
         Try
-            Validate.fso1 = New Scripting.FileSystemObject
+            ReturnForm52B.Validate.fso1 = New Scripting.FileSystemObject
             If (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") And (UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX") Then
                 MsgBox("Sorry, Incorrect file selected", MsgBoxStyle.Critical, "File not correct")
                 Exit Sub
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
 
-            If Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
 
             ' The 10 equals the number of column rules added below; change both together.
-            If Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_11", 10) = False Then
+            If ReturnForm52B.Validate.ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_11", 10) = False Then
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxreturns.example"
                 lblerr.Visible = True
@@ -559,7 +559,7 @@ Partial Public Class MenuPage
             End If
 
 
-            If Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_11", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
+            If ReturnForm52B.Validate.CheckValues(dt, ValDataList, ValidList, ValNamesList, DataTypeList, "Annexure_11", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
                 lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
                 lblerr.ForeColor = Drawing.Color.Red
                 lblerr.Visible = True
