@@ -403,7 +403,7 @@ Partial Public Class MenuPage
                 Exit Sub
             End If
             If CheckValues(dt, DescCol, maxlength, MinLength, colname, "Annexure_15", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString()) = False Then
-                lblerr.Text = "Error Found.Please refer to error file at " + System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString + "\Form52AErrors"
+                lblerr.Text = "Error Found.Please refer to error file at " + System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString + "\Form52BErrors"
                 lblerr.ForeColor = Color.Red
                 lblerr.Visible = True
                 LinkAnnx15.Enabled = True
@@ -495,7 +495,7 @@ Partial Public Class MenuPage
                 Exit Sub
             End If
             If CheckValues(dt, DescCol, maxlength, MinLength, colname, "Annexure_16", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString()) = False Then
-                lblerr.Text = "Error Found.Please refer to error file at " + System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString + "\Form52AErrors"
+                lblerr.Text = "Error Found.Please refer to error file at " + System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString + "\Form52BErrors"
                 lblerr.ForeColor = Color.Red
                 lblerr.Visible = True
                 LinkAnnx16.Enabled = True

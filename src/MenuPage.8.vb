@@ -74,7 +74,7 @@ Partial Public Class MenuPage
 
             ' CheckValues receives the workbook's folder, not one of the subfolders made above.
             If CheckValues(dt, Fieldtype, FieldSize, FieldNames, ColNames, "Annexure_17", Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
-                lblerr.Text = "Error Found.Please refer to error file at " & Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52AErrors"
+                lblerr.Text = "Error Found.Please refer to error file at " & Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
                 lblerr.ForeColor = Red
                 lblerr.Visible = True
                 ' On failure the link stays enabled, so the same sheet can be checked again after

@@ -171,7 +171,7 @@ Module Validate
                     ErrorFile = fso1.CreateTextFile(ErrorFilePath, True)
                 Case "Annexure_8"
                     '''''''''''''''''''' End Of  Annexure7
-                    ErrorFilePath = DirectoryName & "\Form52BErrors\" & "Form52Annexure_8" & ".txt"
+                    ErrorFilePath = DirectoryName & "\Form52BErrors\" & "Form52BAnnexure_8" & ".txt"
                     XmlFilePath = DirectoryName & "\XML\" & "Form52BAnnexure8" & ".xml"
                     XMLFile = fso1.CreateTextFile(XmlFilePath, True)
                     ErrorFile = fso1.CreateTextFile(ErrorFilePath, True)
