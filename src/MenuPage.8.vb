@@ -436,5 +436,72 @@ Partial Public Class MenuPage
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The "Remove Errors" links of the annexures and Branch_Detail: each shows its sheet in the
+    ''' grid with that sheet's error rows and cells, as Linkmain does for Main_Form.
+    ''' </summary>
+    Private Sub LinkAnnx_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkAnnx1.LinkClicked, LinkAnnx2.LinkClicked, LinkAnnx3.LinkClicked, LinkAnnx4.LinkClicked, LinkAnnx5.LinkClicked, LinkAnnx6.LinkClicked, LinkAnnx7.LinkClicked, LinkAnnx8.LinkClicked, LinkAnnx9.LinkClicked, LinkAnnx10.LinkClicked, LinkAnnx11.LinkClicked, LinkAnnx12.LinkClicked, LinkAnnx13.LinkClicked, LinkAnnx14.LinkClicked, LinkAnnx15.LinkClicked, LinkAnnx16.LinkClicked, LinkAnnx17.LinkClicked, LinkAnnxA.LinkClicked, LinkAnnxB.LinkClicked, LinkAnnxC.LinkClicked, Linkbranchdetail.LinkClicked
+        Select Case True
+            Case sender Is LinkAnnx1
+                ShowErrorsInGrid(LinkAnnx1, "Annexure_1", RowErrAnnx1, ColErrAnnx1)
+            Case sender Is LinkAnnx2
+                ShowErrorsInGrid(LinkAnnx2, "Annexure_2", RowErrAnnx2, ColErrAnnx2)
+            Case sender Is LinkAnnx3
+                ShowErrorsInGrid(LinkAnnx3, "Annexure_3", RowErrAnnx3, ColErrAnnx3)
+            Case sender Is LinkAnnx4
+                ShowErrorsInGrid(LinkAnnx4, "Annexure_4", RowErrAnnx4, ColErrAnnx4)
+            Case sender Is LinkAnnx5
+                ShowErrorsInGrid(LinkAnnx5, "Annexure_5", RowErrAnnx5, ColErrAnnx5)
+            Case sender Is LinkAnnx6
+                ShowErrorsInGrid(LinkAnnx6, "Annexure_6", RowErrAnnx6, ColErrAnnx6)
+            Case sender Is LinkAnnx7
+                ShowErrorsInGrid(LinkAnnx7, "Annexure_7", RowErrAnnx7, ColErrAnnx7)
+            Case sender Is LinkAnnx8
+                ShowErrorsInGrid(LinkAnnx8, "Annexure_8", RowErrAnnx8, ColErrAnnx8)
+            Case sender Is LinkAnnx9
+                ShowErrorsInGrid(LinkAnnx9, "Annexure_9", RowErrAnnx9, ColErrAnnx9)
+            Case sender Is LinkAnnx10
+                ShowErrorsInGrid(LinkAnnx10, "Annexure_10", RowErrAnnx10, ColErrAnnx10)
+            Case sender Is LinkAnnx11
+                ShowErrorsInGrid(LinkAnnx11, "Annexure_11", RowErrAnnx11, ColErrAnnx11)
+            Case sender Is LinkAnnx12
+                ShowErrorsInGrid(LinkAnnx12, "Annexure_12", RowErrAnnx12, ColErrAnnx12)
+            Case sender Is LinkAnnx13
+                ShowErrorsInGrid(LinkAnnx13, "Annexure_13", RowErrAnnx13, ColErrAnnx13)
+            Case sender Is LinkAnnx14
+                ShowErrorsInGrid(LinkAnnx14, "Annexure_14", RowErrAnnx14, ColErrAnnx14)
+            Case sender Is LinkAnnx15
+                ShowErrorsInGrid(LinkAnnx15, "Annexure_15", RowErrAnnx15, ColErrAnnx15)
+            Case sender Is LinkAnnx16
+                ShowErrorsInGrid(LinkAnnx16, "Annexure_16", RowErrAnnx16, ColErrAnnx16)
+            Case sender Is LinkAnnx17
+                ShowErrorsInGrid(LinkAnnx17, "Annexure_17", RowErrAnnx17, ColErrAnnx17)
+            Case sender Is LinkAnnxA
+                ShowErrorsInGrid(LinkAnnxA, "Annexure_a", RowErrAnnxA, ColErrAnnxA)
+            Case sender Is LinkAnnxB
+                ShowErrorsInGrid(LinkAnnxB, "Annexure_b", RowErrAnnxB, ColErrAnnxB)
+            Case sender Is LinkAnnxC
+                ShowErrorsInGrid(LinkAnnxC, "Annexure_c", RowErrAnnxC, ColErrAnnxC)
+            Case sender Is Linkbranchdetail
+                ShowErrorsInGrid(Linkbranchdetail, "Branch_Detail", RowErrBranchDetail, ColErrBranchDetail)
+        End Select
+    End Sub
+
+    Private Sub ShowErrorsInGrid(ByVal Link As LinkLabel, ByVal Sheet As String, ByVal RowErr As ArrayList, ByVal ColErr As ArrayList)
+        Try
+            dt.Clear()
+            dt.Dispose()
+
+            SQL = "SELECT * FROM [" & Sheet & "$]"
+            dt = SqlDataFunctions.LoadData(OpenFileDialog1.FileName, SQL, Sheet)
+
+            Link.Visible = False
+            GridData.Show()
+            GridData.LoadDatagrid(dt, Sheet, RowErr, ColErr)
+
+        Catch ex As Exception
+            MsgBox("An Error Occured in the application.Please check the data in your excel sheet.If the problem persist,please contact Commercial Taxes Department", MsgBoxStyle.Critical)
+        End Try
+    End Sub
 
 End Class
