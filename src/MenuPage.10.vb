@@ -315,4 +315,12 @@ Partial Public Class MenuPage
         End If
     End Sub
 
+    Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
+
+        OpenFolder.RootFolder = Environment.SpecialFolder.Desktop
+        If (OpenFolder.ShowDialog() = DialogResult.OK) Then
+            txtXml.Text = OpenFolder.SelectedPath
+        End If
+    End Sub
+
 End Class

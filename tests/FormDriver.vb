@@ -15,6 +15,11 @@ Module FormDriver
         GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})
     End Sub
 
+    ''' <summary>Presses the button, shown or not, through its Click event.</summary>
+    Sub Press(ByVal Button As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Button, {EventArgs.Empty})
+    End Sub
+
     ''' <summary>Runs the action, answering each message box it opens; returns their texts.</summary>
     Function AnsweringMessageBoxes(ByVal Action As Action, Optional ByVal Answer As DialogResult = DialogResult.OK) As List(Of String)
         Dim texts As New List(Of String)
