@@ -9,6 +9,21 @@ Partial Public Class MenuPage
 
 
 
+    ''' <summary>
+    ''' Fills the certificate lists of the upload and registration tabs from the certificate store,
+    ''' and keeps the tabs of the user type given as the program's first argument (D, C or F).
+    ''' </summary>
+    Private Sub MenuPage_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        For Each CertificateList As ComboBox In {CMBNew_DigiSign, CmbPendingDigiSign, ComboBox4}
+            CertificateList.DisplayMember = "Text"
+            CertificateList.Items.AddRange(GetCertificateItems().ToArray())
+            CertificateList.SelectedIndex = 0
+        Next
+        If My.Application.CommandLineArgs.Count > 0 Then
+            SetUserType(My.Application.CommandLineArgs(0))
+        End If
+    End Sub
+
     Friend Sub SetUserType(ByVal UserType As String)
         If UserType = "F" Then
             Me.TabControl1.TabPages.Remove(Me.TabPage2)

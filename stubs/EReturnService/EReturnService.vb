@@ -61,10 +61,6 @@ Public Class EReturnService
         worker.Start()
     End Sub
 
-    Public Sub [Stop]()
-        Listener.Close()
-    End Sub
-
     Private Sub Answer(ByVal Context As HttpListenerContext)
         Dim status As Integer = 200
         Dim body As String
