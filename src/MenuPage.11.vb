@@ -82,6 +82,7 @@ Partial Public Class MenuPage
         NFCUseriD = txtRptNFCID.Text
         SHA256KEY = UCase(GetMD5Hash(LCase(GetMD5Hash(txtRptNFCpwd.Text + NFCUseriD)) + Randomkey))
         ReceiptNo = txtRptReceiptNo.Text
+        RptDataSet = FileUploadRef.FC_GetAckReceipt(ReceiptNo, NFCUseriD, SHA256KEY, Randomkey)
         If Not RptDataSet.Tables.Contains("Data") Then
             MessageBox.Show("Records Not Found...!!!")
         Else

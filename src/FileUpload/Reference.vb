@@ -47,6 +47,11 @@ Namespace FileUpload
             Return CType(Me.Invoke("RegDigitalSign", New Object() {TinNo, HashValue, Salt, CN, ThumbPrint, IssuerName, SerialNo, ValidFrom, ValidTo, Email, PublicKey})(0), String)
         End Function
 
+        <SoapDocumentMethod("http://tempuri.org/FC_GetAckReceipt", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=SoapParameterStyle.Wrapped)>
+        Public Function FC_GetAckReceipt(ByVal ReceiptNo As String, ByVal UserID As String, ByVal HashValue As String, ByVal Salt As String) As DataSet
+            Return CType(Me.Invoke("FC_GetAckReceipt", New Object() {ReceiptNo, UserID, HashValue, Salt})(0), DataSet)
+        End Function
+
     End Class
 
 End Namespace

@@ -6,7 +6,8 @@
 '   certificates.txt  the registered certificates, a line each: TIN, thumbprint, serial number,
 '                     name, issuer, valid from, valid to, public key algorithm (tab-separated)
 '   returns\<receipt number>\  a return received: return.txt (TIN, a tab, assessment year) and
-'                     the XML of each sheet received on it, named after the sheet
+'                     the XML of each sheet received on it, named after the sheet; the NSDL/FC
+'                     users fetch its acknowledgement (FC_GetAckReceipt)
 ' Start: mono EReturnService.exe [--port 8052] [--data ereturn-data] [--tool-version TOOL5.0]
 Imports System.Net
 Imports System.Security.Cryptography
@@ -102,7 +103,8 @@ Public Class EReturnService
             Dim text As New StringWriter()
             CType(Result, DataSet).WriteXmlSchema(text)
             CType(Result, DataSet).WriteXml(text, XmlWriteMode.DiffGram)
-            Return text.ToString().Replace("<?xml version=""1.0"" encoding=""utf-16""?>", "")
+            ' The rows are in no namespace, not in the service's, which the Result element sets.
+            Return text.ToString().Replace("<?xml version=""1.0"" encoding=""utf-16""?>", "").Replace("<diffgr:diffgram ", "<diffgr:diffgram xmlns="""" ")
         End If
         Return Global.System.Security.SecurityElement.Escape(CStr(Result))
     End Function
@@ -150,6 +152,19 @@ Public Class EReturnService
                 If IsCertificateRegistered(tin, arg("ThumbPrint"), arg("SerialNo")) Then Return "This Digital Signature is already registered for your TIN."
                 File.AppendAllText(Path.Combine(DataFolder, "certificates.txt"), String.Join(vbTab, {tin, arg("ThumbPrint"), arg("SerialNo"), arg("CN"), arg("IssuerName"), arg("ValidFrom"), arg("ValidTo"), arg("PublicKey")}) & vbLf)
                 Return "Digital Signature registered successfully for TIN " & tin & "."
+            Case "FC_GetAckReceipt"
+                Dim receipt As New DataSet()
+                Dim users As Dictionary(Of String, String) = Table("users.txt")
+                Dim returned As String() = ReturnOf(arg("ReceiptNo"))
+                If returned Is Nothing OrElse Not users.ContainsKey(arg("UserID")) OrElse Hash(users(arg("UserID")) & arg("UserID"), arg("Salt")) <> arg("HashValue") Then Return receipt
+                Dim data As DataTable = receipt.Tables.Add("Data")
+                For Each column As String In {"ReceiptNo", "TIN", "AssessmentYear", "Sheet", "Received"}
+                    data.Columns.Add(column)
+                Next
+                For Each sheet As String In Directory.GetFiles(Path.Combine(DataFolder, "returns", arg("ReceiptNo")), "*.xml")
+                    data.Rows.Add(arg("ReceiptNo"), returned(0), returned(1), Path.GetFileNameWithoutExtension(sheet), File.GetLastWriteTime(sheet).ToString("dd/MM/yyyy HH:mm:ss"))
+                Next
+                Return receipt
         End Select
         Throw New ArgumentException("Unknown method.")
     End Function
