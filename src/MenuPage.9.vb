@@ -24,6 +24,17 @@ Partial Public Class MenuPage
         End If
     End Sub
 
+    ''' <summary>
+    ''' Under Mono the upload tab's group box is drawn over the controls that stand in front of it
+    ''' (the PAN field, the messages, the receipt number); stacking the tab's controls again in
+    ''' their own order, when the tab shows and when the receipt labels grow, mends that.
+    ''' </summary>
+    Private Sub StackUploadTab(ByVal sender As Object, ByVal e As EventArgs) Handles TabPage2.VisibleChanged, lblmsg.SizeChanged, lblRcpt.SizeChanged
+        For Each Stacked As Control In TabPage2.Controls.Cast(Of Control)().Reverse().ToList()
+            Stacked.BringToFront()
+        Next
+    End Sub
+
     Friend Sub SetUserType(ByVal UserType As String)
         If UserType = "F" Then
             Me.TabControl1.TabPages.Remove(Me.TabPage2)

@@ -53,7 +53,7 @@ Public Class CertificateTests
             Assert.Equal(registered.GetNameInfo(X509NameType.SimpleName, False), form.Label39.Text)
             form.txt_tindr.Text = Tin
             form.txtDCPwd.Text = Password
-            Assert.Equal({"Digital Signature registered successfully for TIN " & Tin & "."}, AnsweringMessageBoxes(Sub() Press(form.btn_registerdc)))
+            Assert.Equal({"Digital Signature registered successfully for TIN " & Tin & "."}, AnsweringDialogs(Sub() Press(form.btn_registerdc)))
         End Using
         Assert.Contains(registered.Thumbprint & vbTab & registered.SerialNumber, File.ReadAllText(Path.Combine(data, "certificates.txt")))
 
@@ -78,7 +78,7 @@ Public Class CertificateTests
             list.SelectedIndex = ItemOf(list, certificate)
             form.txt_tindr.Text = Tin
             form.txtDCPwd.Text = "wrong"
-            Assert.Equal({"Invalid e-Return Password. Please try again."}, AnsweringMessageBoxes(Sub() Press(form.btn_registerdc)))
+            Assert.Equal({"Invalid e-Return Password. Please try again."}, AnsweringDialogs(Sub() Press(form.btn_registerdc)))
         End Using
     End Sub
 

@@ -20,8 +20,8 @@ Module FormDriver
         GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Button, {EventArgs.Empty})
     End Sub
 
-    ''' <summary>Runs the action, answering each message box it opens; returns their texts.</summary>
-    Function AnsweringMessageBoxes(ByVal Action As Action, Optional ByVal Answer As DialogResult = DialogResult.OK) As List(Of String)
+    ''' <summary>Runs the action, answering each dialog it opens; returns the texts of the message boxes.</summary>
+    Function AnsweringDialogs(ByVal Action As Action, Optional ByVal Answer As DialogResult = DialogResult.OK) As List(Of String)
         Dim texts As New List(Of String)
         Dim watcher As New Timer With {.Interval = 50}
         AddHandler watcher.Tick, Sub()
@@ -29,6 +29,9 @@ Module FormDriver
                                          If open.GetType().Name = "MessageBoxForm" Then
                                              texts.Add(CStr(open.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(open)))
                                              open.DialogResult = Answer
+                                         ElseIf open.Modal Then
+                                             ' A file or folder dialog answers through its own button.
+                                             open.AcceptButton.PerformClick()
                                          End If
                                      Next
                                  End Sub

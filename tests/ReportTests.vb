@@ -12,7 +12,7 @@ Public Class ReportTests
             form.txtRptReceiptNo.Text = Receipt
             form.txtRptNFCID.Text = "FC0001"
             form.txtRptNFCpwd.Text = UserPassword
-            Return AnsweringMessageBoxes(Sub() Press(form.btnRptAck))
+            Return AnsweringDialogs(Sub() Press(form.btnRptAck))
         End Using
     End Function
 

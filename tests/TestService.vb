@@ -30,8 +30,8 @@ Module TestService
             Service = Process.Start(New ProcessStartInfo("mono", """" & GetType(EReturnService).Assembly.Location & """ --port 18052 --data """ & Folder & """ --tool-version " & ToolVersion) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Service.StandardOutput.ReadLine()
             ServiceToolVersion = ToolVersion
-            ReturnForm52B.My.MySettings.Default("ReturnForm24_FileUpload_UploadXMLFile_Form52") = "http://127.0.0.1:18052/ereturnwebservice/UploadXMLFile_Form52.asmx"
         End If
+        ReturnForm52B.My.MySettings.Default("ReturnForm24_FileUpload_UploadXMLFile_Form52") = "http://127.0.0.1:18052/ereturnwebservice/UploadXMLFile_Form52.asmx"
         Return Folder
     End Function
 

@@ -23,8 +23,10 @@ Public Class UploadTests
         Dim form As New MenuPage()
         form.txtPwd.Text = DealerPassword
         form.txtPan.Text = "ABCDE1234F"
-        form.txtXml.Text = XmlFolder
-        AnsweringMessageBoxes(Sub() Press(form.btnUpload), Answer)
+        form.OpenFolder.SelectedPath = XmlFolder
+        AnsweringDialogs(Sub() Press(form.btnBrowse))
+        Assert.Equal(XmlFolder, form.txtXml.Text)
+        AnsweringDialogs(Sub() Press(form.btnUpload), Answer)
         Return form
     End Function
 
@@ -124,12 +126,12 @@ Public Class UploadTests
     <Fact>
     Public Sub EmptyFieldsAreAskedFor()
         Using form As New MenuPage()
-            Assert.Equal({"Please Enter e-Return Password"}, AnsweringMessageBoxes(Sub() Press(form.btnUpload)))
+            Assert.Equal({"Please Enter e-Return Password"}, AnsweringDialogs(Sub() Press(form.btnUpload)))
             form.txtPwd.Text = Password
-            Assert.Equal({"Please Enter PAN Number"}, AnsweringMessageBoxes(Sub() Press(form.btnUpload)))
+            Assert.Equal({"Please Enter PAN Number"}, AnsweringDialogs(Sub() Press(form.btnUpload)))
             form.txtPan.Text = "ABCDE1234F"
-            Assert.Equal({"Please Select XML Folder"}, AnsweringMessageBoxes(Sub() Press(form.btnUpload)))
-            Assert.Equal({"Please Select XML Folder"}, AnsweringMessageBoxes(Sub() Press(form.Button4)))
+            Assert.Equal({"Please Select XML Folder"}, AnsweringDialogs(Sub() Press(form.btnUpload)))
+            Assert.Equal({"Please Select XML Folder"}, AnsweringDialogs(Sub() Press(form.Button4)))
         End Using
     End Sub
 

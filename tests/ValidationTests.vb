@@ -63,7 +63,7 @@ Public Class ValidationTests
         Dim workbook As String = Save(MainForm())
         Dim other As String = Path.Combine(Path.GetDirectoryName(workbook), "Return.xlsx")
         File.Move(workbook, other)
-        Dim messages As List(Of String) = AnsweringMessageBoxes(Sub() Validated(other, "LinkMainForm").Dispose())
+        Dim messages As List(Of String) = AnsweringDialogs(Sub() Validated(other, "LinkMainForm").Dispose())
         Assert.Equal({"Sorry, Incorrect file selected"}, messages)
         Assert.False(Directory.Exists(Path.Combine(Path.GetDirectoryName(workbook), "XML")))
     End Sub
