@@ -19,10 +19,7 @@ Public Class ReportTests
     <Fact>
     Public Sub ReceiptOfAnUploadGivesPdfListingItsSheets()
         Reset()
-        Dim receipt As String
-        Using form As MenuPage = UploadTests.UploadNewReturn(UploadTests.ValidatedXmlFolder(), Password)
-            receipt = form.lblRcpt.Text
-        End Using
+        Dim receipt As String = UploadTests.ReceiptOfNewReturn(UploadTests.ValidatedXmlFolder())
         Dim pdf As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "AckReceipt_" & receipt & ".pdf")
         If File.Exists(pdf) Then File.Delete(pdf)
 
@@ -38,10 +35,7 @@ Public Class ReportTests
     <Fact>
     Public Sub ReceiptNumberAndPasswordAreChecked()
         Reset()
-        Dim receipt As String
-        Using form As MenuPage = UploadTests.UploadNewReturn(UploadTests.ValidatedXmlFolder(), Password)
-            receipt = form.lblRcpt.Text
-        End Using
+        Dim receipt As String = UploadTests.ReceiptOfNewReturn(UploadTests.ValidatedXmlFolder())
         Assert.Equal({"Invalid Receipt No."}, AskForReport(receipt.Substring(1), "Fc@123"))
         Assert.Equal({"Invalid Receipt No."}, AskForReport("2026121500000A", "Fc@123"))
         Assert.Equal({"Records Not Found...!!!"}, AskForReport(receipt, "wrong"))

@@ -30,6 +30,13 @@ Public Class UploadTests
         Return form
     End Function
 
+    ''' <summary>The receipt number of a new return uploaded from the folder by the dealer.</summary>
+    Friend Shared Function ReceiptOfNewReturn(ByVal XmlFolder As String) As String
+        Using form As MenuPage = UploadNewReturn(XmlFolder, Password)
+            Return form.lblRcpt.Text
+        End Using
+    End Function
+
     <Fact>
     Public Sub NewReturnGetsReceiptAndPendingFilesUploadOnIt()
         Dim data As String = Reset()
@@ -68,10 +75,7 @@ Public Class UploadTests
     Public Sub PendingUploadWithWrongPasswordOrReceiptIsRefused()
         Reset()
         Dim xml As String = ValidatedXmlFolder()
-        Dim receipt As String
-        Using form As MenuPage = UploadNewReturn(xml, Password)
-            receipt = form.lblRcpt.Text
-        End Using
+        Dim receipt As String = ReceiptOfNewReturn(xml)
         Using form As New MenuPage()
             form.Show()
             form.SetUserType("D")
@@ -100,10 +104,7 @@ Public Class UploadTests
     Public Sub ReturnWithReceiptUploadsOnThatReceiptWhenTheDealerSaysYes()
         Reset()
         Dim xml As String = ValidatedXmlFolder()
-        Dim receipt As String
-        Using form As MenuPage = UploadNewReturn(xml, Password)
-            receipt = form.lblRcpt.Text
-        End Using
+        Dim receipt As String = ReceiptOfNewReturn(xml)
         Using form As MenuPage = UploadNewReturn(xml, Password, DialogResult.Yes)
             Assert.Equal(receipt, form.lblRcpt.Text)
             Assert.StartsWith(">> Form-52B Main Form : " & receipt, form.lblRcptMsg.Text)
