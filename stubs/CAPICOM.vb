@@ -7,20 +7,15 @@ Imports System.Security.Cryptography.X509Certificates
 Namespace CAPICOM
 
     Public Enum CAPICOM_STORE_LOCATION
-        CAPICOM_MEMORY_STORE = 0
-        CAPICOM_LOCAL_MACHINE_STORE = 1
         CAPICOM_CURRENT_USER_STORE = 2
     End Enum
 
     Public Enum CAPICOM_STORE_OPEN_MODE
         CAPICOM_STORE_OPEN_READ_ONLY = 0
-        CAPICOM_STORE_OPEN_READ_WRITE = 1
     End Enum
 
     Public Enum CAPICOM_CERT_INFO_TYPE
         CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME = 0
-        CAPICOM_CERT_INFO_ISSUER_SIMPLE_NAME = 1
-        CAPICOM_CERT_INFO_SUBJECT_DNS_NAME = 6
         CAPICOM_CERT_INFO_ISSUER_DNS_NAME = 7
     End Enum
 
@@ -28,8 +23,8 @@ Namespace CAPICOM
         Private Certs As New List(Of Certificate)
 
         Public Sub Open(ByVal Location As CAPICOM_STORE_LOCATION, ByVal StoreName As String, ByVal OpenMode As CAPICOM_STORE_OPEN_MODE)
-            Dim x509 As New X509Store(StoreName, If(Location = CAPICOM_STORE_LOCATION.CAPICOM_LOCAL_MACHINE_STORE, StoreLocation.LocalMachine, StoreLocation.CurrentUser))
-            x509.Open(If(OpenMode = CAPICOM_STORE_OPEN_MODE.CAPICOM_STORE_OPEN_READ_ONLY, OpenFlags.ReadOnly, OpenFlags.ReadWrite))
+            Dim x509 As New X509Store(StoreName, StoreLocation.CurrentUser)
+            x509.Open(OpenFlags.ReadOnly)
             Certs = New List(Of Certificate)
             For Each cert As X509Certificate2 In x509.Certificates
                 Certs.Add(New Certificate(cert))
@@ -59,16 +54,8 @@ Namespace CAPICOM
         End Sub
 
         Public Function GetInfo(ByVal InfoType As CAPICOM_CERT_INFO_TYPE) As String
-            Select Case InfoType
-                Case CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME
-                    Return Cert.GetNameInfo(X509NameType.SimpleName, False)
-                Case CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_ISSUER_SIMPLE_NAME
-                    Return Cert.GetNameInfo(X509NameType.SimpleName, True)
-                Case CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_DNS_NAME
-                    Return Cert.GetNameInfo(X509NameType.DnsName, False)
-                Case Else
-                    Return Cert.GetNameInfo(X509NameType.DnsName, True)
-            End Select
+            If InfoType = CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME Then Return Cert.GetNameInfo(X509NameType.SimpleName, False)
+            Return Cert.GetNameInfo(X509NameType.DnsName, True)
         End Function
 
         Public ReadOnly Property Thumbprint() As String

@@ -12,7 +12,6 @@ Imports System.Text.RegularExpressions
 Imports ExcelDataReader
 
 Public Class OleDbConnection
-    Implements IDisposable
 
     Public Property ConnectionString As String = ""
     Public Property State As ConnectionState = ConnectionState.Closed
@@ -31,10 +30,6 @@ Public Class OleDbConnection
 
     Public Sub Close()
         State = ConnectionState.Closed
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Close()
     End Sub
 
     Friend ReadOnly Property DataSource As String

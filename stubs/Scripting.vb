@@ -7,7 +7,6 @@ Namespace Scripting
     Public Interface IFileSystem3
         Function FolderExists(ByVal FolderSpec As String) As Boolean
         Function CreateFolder(ByVal Path As String) As Object
-        Function CreateTextFile(ByVal FileName As String, Optional ByVal Overwrite As Boolean = True) As TextStream
     End Interface
 
     Public Class FileSystemObject
@@ -22,7 +21,7 @@ Namespace Scripting
             Return Directory.CreateDirectory(Path)
         End Function
 
-        Public Function CreateTextFile(ByVal FileName As String, Optional ByVal Overwrite As Boolean = True) As TextStream Implements IFileSystem3.CreateTextFile
+        Public Function CreateTextFile(ByVal FileName As String, Optional ByVal Overwrite As Boolean = True) As TextStream
             Return New TextStream(New FileStream(FileName, If(Overwrite, FileMode.Create, FileMode.CreateNew), FileAccess.Write))
         End Function
     End Class
