@@ -413,27 +413,7 @@ Partial Public Class MenuPage
     ''' OpenFileDialog1.FileName already pointing at the workbook.
     ''' </summary>
     Private Sub Linkmain_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles Linkmain.LinkClicked
-
-        Try
-
-            dt.Clear()
-            dt.Dispose()
-
-            SQL = "SELECT * FROM [Main_Form$]"
-            dt = SqlDataFunctions.LoadData(OpenFileDialog1.FileName, SQL, "Main_Form")
-
-            ' The link is hidden before the grid opens, so Main_Form is loaded at most once per
-            ' run. If Show or LoadDatagrid throws, the link is already hidden and stays that way.
-            ' If LoadData throws, the link stays visible and can be clicked again.
-            Linkmain.Visible = False
-            GridData.Show()
-            ' RowErrMain and ColErrMain are passed along with the table so the grid receives them
-            ' for this sheet.
-            GridData.LoadDatagrid(dt, "Main_Form", RowErrMain, ColErrMain)
-
-        Catch ex As Exception
-            MsgBox("An Error Occured in the application.Please check the data in your excel sheet.If the problem persist,please contact Commercial Taxes Department", MsgBoxStyle.Critical)
-        End Try
+        ShowErrorsInGrid(Linkmain, "Main_Form", RowErrMain, ColErrMain)
     End Sub
 
     ''' <summary>
@@ -495,8 +475,13 @@ Partial Public Class MenuPage
             SQL = "SELECT * FROM [" & Sheet & "$]"
             dt = SqlDataFunctions.LoadData(OpenFileDialog1.FileName, SQL, Sheet)
 
+            ' The link is hidden before the grid opens, so the sheet is loaded at most once per
+            ' run. If Show or LoadDatagrid throws, the link is already hidden and stays that way.
+            ' If LoadData throws, the link stays visible and can be clicked again.
             Link.Visible = False
             GridData.Show()
+            ' The sheet's RowErr and ColErr lists are passed along with the table so the grid
+            ' receives them for this sheet.
             GridData.LoadDatagrid(dt, Sheet, RowErr, ColErr)
 
         Catch ex As Exception
