@@ -57,6 +57,8 @@ Partial Public Class MenuPage
             Me.GroupBoxCSC.Visible = False
             Me.GroupBoxFC.Visible = False
         End If
+        ' Under Mono the page selected in place of a removed one is not shown by itself.
+        Me.TabControl1.SelectedTab.Show()
     End Sub
     Private Sub btnUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpload.Click
         If Len(Trim(txtPwd.Text)) = 0 Then

@@ -88,9 +88,10 @@ Public Class CertificateTests
     <InlineData("F", "Temporary Receipt/Zero Return|Validate Excel and Create ZIP|Upload Files|Print Reports|Registration for Digital Signatures", False, False, True)>
     Public Sub UserTypeKeepsItsTabsAndGroups(ByVal UserType As String, ByVal Tabs As String, ByVal Dealer As Boolean, ByVal CSC As Boolean, ByVal FC As Boolean)
         Using form As New MenuPage()
+            AddHandler form.Load, Sub() form.SetUserType(UserType)
             form.Show()
-            form.SetUserType(UserType)
             Assert.Equal(Tabs, String.Join("|", form.TabControl1.TabPages.Cast(Of TabPage)().Select(Function(page) page.Text)))
+            Assert.True(form.TabControl1.SelectedTab.Visible)
             form.TabControl1.SelectedTab = form.TabPage3
             Assert.Equal({Dealer, CSC, FC}, {form.GroupBoxDealer.Visible, form.GroupBoxCSC.Visible, form.GroupBoxFC.Visible})
             If form.TabControl1.TabPages.Contains(form.TabPage6) Then
