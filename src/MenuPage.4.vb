@@ -24,7 +24,7 @@ Partial Public Class MenuPage
     ''' folder chosen here is where the output folders will be created.
     ''' </summary>
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        OpenFileDialog1.InitialDirectory = Application.ExecutablePath
+        OpenFileDialog1.InitialDirectory = Application.StartupPath
         OpenFileDialog1.Filter = "VAT Excel Files|ReturnForm52B.xlsx|All files|*.*"
 
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -137,6 +137,7 @@ Partial Public Class MenuPage
                 Linkmain.Text = "Success"
                 Linkmain.ForeColor = Drawing.Color.Green
                 PB21.Visible = True
+                PB21.Image = SuccessImage(PB21)
             End If
 
         Catch ex As Exception
@@ -260,6 +261,7 @@ Partial Public Class MenuPage
                 LinkAnnx1.Text = "Success"
                 LinkAnnx1.ForeColor = Drawing.Color.Green
                 PB2.Visible = True
+                PB2.Image = SuccessImage(PB2)
             End If
 
         Catch ex As Exception

@@ -124,6 +124,7 @@ Partial Public Class MenuPage
                     LinkAnnx2.Text = "Success"
                     LinkAnnx2.ForeColor = Color.Green
                     PB4.Visible = True
+                    PB4.Image = SuccessImage(PB4)
                 End If
             End If
         Catch ex As Exception
@@ -229,6 +230,7 @@ Partial Public Class MenuPage
                     LinkAnnx3.Text = "Success"
                     LinkAnnx3.ForeColor = Color.Green
                     PB5.Visible = True
+                    PB5.Image = SuccessImage(PB5)
                 End If
             End If
         Catch ex As Exception
@@ -327,6 +329,7 @@ Partial Public Class MenuPage
                     LinkAnnx4.Text = "Success"
                     LinkAnnx4.ForeColor = Color.Green
                     PB6.Visible = True
+                    PB6.Image = SuccessImage(PB6)
                 End If
             End If
         Catch ex As Exception
@@ -426,6 +429,7 @@ Partial Public Class MenuPage
                     LinkAnnx5.Text = "Success"
                     LinkAnnx5.ForeColor = Color.Green
                     PB7.Visible = True
+                    PB7.Image = SuccessImage(PB7)
                 End If
             End If
         Catch ex As Exception
@@ -438,100 +442,103 @@ Partial Public Class MenuPage
     ''' LinkAnnx6 and PB8.
     ''' </summary>
     Private Sub lnkAnnexure6_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkAnnexure6.LinkClicked
-        fso1 = New Scripting.FileSystemObject
-        ' Only the file name is compared, upper-cased. A wrong workbook stops here before any
-        ' folder is created.
-        If UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX" And UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX" Then
-            MsgBox("Sorry, Incorrect file selected", MsgBoxStyle.Critical, "File not correct")
-        Else
-            ' Each folder is created only when absent, because CreateFolder raises an error for an
-            ' existing folder.
-            If fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
-            End If
-
-            If fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
-            End If
-
-            If fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
-            End If
-
-            ' The 6 equals the six entries in each rule list below.
-            If ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_6", 6) = False Then
-                lblerr.ForeColor = Color.Red
-                lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxportal.example"
-                lblerr.Visible = True
-                Exit Sub
-            End If
-            ' dt must already hold a table at this point, or Clear throws.
-            dt.Clear()
-            dt.Dispose()
-            SQL = "SELECT * FROM [Annexure_6$]"
-
-            dt = SqlDataFunctions.LoadData(OpenFileDialog1.FileName, SQL, "Annexure_6")
-
-            Dim DataTypeList As New ArrayList()
-            Dim FieldSizeList As New ArrayList()
-            Dim FieldNameList As New ArrayList()
-            Dim ValueList As New ArrayList()
-
-            DataTypeList.Add("TIN")
-            DataTypeList.Add("AYear")
-            DataTypeList.Add("Char")
-            DataTypeList.Add("Number")
-            DataTypeList.Add("Number")
-            DataTypeList.Add("Number")
-
-            FieldSizeList.Add("11")
-            FieldSizeList.Add("9")
-            FieldSizeList.Add("200")
-            FieldSizeList.Add("18")
-            FieldSizeList.Add("18")
-            FieldSizeList.Add("18")
-
-            FieldNameList.Add("Dealer TIN")
-            FieldNameList.Add("Assessment Year")
-            FieldNameList.Add("Commodity Name")
-            FieldNameList.Add("Tax Rate")
-            FieldNameList.Add("Taxable  turnover")
-            FieldNameList.Add("Tax Amount")
-
-            ValueList.Add("DealerTin")
-            ValueList.Add("AssYear")
-            ValueList.Add("CommName")
-            ValueList.Add("TaxRate")
-            ValueList.Add("Taxableturnover")
-            ValueList.Add("TaxAmount")
-
-            ' An empty sheet skips CheckValues. Exit Sub here behaves the same as Return in the
-            ' other handlers.
-            If dt.Rows.Count = 0 Then
-                LinkAnnx6.Text = "No Data Found.."
-                Exit Sub
-            End If
-
-            If CheckValues(dt, DataTypeList, FieldSizeList, FieldNameList, ValueList, "Annexure_6", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
-                lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
-                lblerr.ForeColor = Color.Red
-                lblerr.Visible = True
-                LinkAnnx6.Enabled = True
-                LinkAnnx6.Text = "Remove Errors"
-                PB8.Visible = True
-                PB8.Image = PB8.ErrorImage
+        Try
+            fso1 = New Scripting.FileSystemObject
+            ' Only the file name is compared, upper-cased. A wrong workbook stops here before any
+            ' folder is created.
+            If UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX" And UCase(System.IO.Path.GetFileName(OpenFileDialog1.FileName)) <> "RETURNFORM52B.XLSX" Then
+                MsgBox("Sorry, Incorrect file selected", MsgBoxStyle.Critical, "File not correct")
             Else
-                lblerr.Text = "XML Files created at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\XML"
-                lblerr.ForeColor = Color.Green
-                lblerr.Visible = True
-                LinkAnnx6.Enabled = False
-                LinkAnnx6.Text = "Success"
-                LinkAnnx6.ForeColor = Color.Green
-                PB8.Visible = True
+                ' Each folder is created only when absent, because CreateFolder raises an error for an
+                ' existing folder.
+                If fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                    fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+                End If
+
+                If fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                    fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+                End If
+
+                If fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                    fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+                End If
+
+                ' The 6 equals the six entries in each rule list below.
+                If ChkValidExcelFile(OpenFileDialog1.FileName, "Annexure_6", 6) = False Then
+                    lblerr.ForeColor = Color.Red
+                    lblerr.Text = "Invalid Excel File.Please download Latest Excel Files from www.taxportal.example"
+                    lblerr.Visible = True
+                    Exit Sub
+                End If
+                ' dt must already hold a table at this point, or Clear throws.
+                dt.Clear()
+                dt.Dispose()
+                SQL = "SELECT * FROM [Annexure_6$]"
+
+                dt = SqlDataFunctions.LoadData(OpenFileDialog1.FileName, SQL, "Annexure_6")
+
+                Dim DataTypeList As New ArrayList()
+                Dim FieldSizeList As New ArrayList()
+                Dim FieldNameList As New ArrayList()
+                Dim ValueList As New ArrayList()
+
+                DataTypeList.Add("TIN")
+                DataTypeList.Add("AYear")
+                DataTypeList.Add("Char")
+                DataTypeList.Add("Number")
+                DataTypeList.Add("Number")
+                DataTypeList.Add("Number")
+
+                FieldSizeList.Add("11")
+                FieldSizeList.Add("9")
+                FieldSizeList.Add("200")
+                FieldSizeList.Add("18")
+                FieldSizeList.Add("18")
+                FieldSizeList.Add("18")
+
+                FieldNameList.Add("Dealer TIN")
+                FieldNameList.Add("Assessment Year")
+                FieldNameList.Add("Commodity Name")
+                FieldNameList.Add("Tax Rate")
+                FieldNameList.Add("Taxable  turnover")
+                FieldNameList.Add("Tax Amount")
+
+                ValueList.Add("DealerTin")
+                ValueList.Add("AssYear")
+                ValueList.Add("CommName")
+                ValueList.Add("TaxRate")
+                ValueList.Add("Taxableturnover")
+                ValueList.Add("TaxAmount")
+
+                ' An empty sheet skips CheckValues. Exit Sub here behaves the same as Return in the
+                ' other handlers.
+                If dt.Rows.Count = 0 Then
+                    LinkAnnx6.Text = "No Data Found.."
+                    Exit Sub
+                End If
+
+                If CheckValues(dt, DataTypeList, FieldSizeList, FieldNameList, ValueList, "Annexure_6", System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString) = False Then
+                    lblerr.Text = "Error Found.Please refer to error file at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\Form52BErrors"
+                    lblerr.ForeColor = Color.Red
+                    lblerr.Visible = True
+                    LinkAnnx6.Enabled = True
+                    LinkAnnx6.Text = "Remove Errors"
+                    PB8.Visible = True
+                    PB8.Image = PB8.ErrorImage
+                Else
+                    lblerr.Text = "XML Files created at " & System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName).ToString & "\XML"
+                    lblerr.ForeColor = Color.Green
+                    lblerr.Visible = True
+                    LinkAnnx6.Enabled = False
+                    LinkAnnx6.Text = "Success"
+                    LinkAnnx6.ForeColor = Color.Green
+                    PB8.Visible = True
+                    PB8.Image = SuccessImage(PB8)
+                End If
             End If
-        End If
-
-
+        Catch ex As Exception
+            MsgBox("An Error Occured in the application.Please check the data in your excel sheet.If the problem persist,please contact Commercial Taxes Department", MsgBoxStyle.Critical)
+        End Try
     End Sub
 
 End Class

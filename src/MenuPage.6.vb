@@ -124,6 +124,7 @@ Partial Public Class MenuPage
                 LinkAnnx7.Text = "Success"
                 LinkAnnx7.ForeColor = Drawing.Color.Green
                 PB9.Visible = True
+                PB9.Image = SuccessImage(PB9)
             End If
 
         Catch ex As Exception
@@ -237,6 +238,7 @@ Partial Public Class MenuPage
                 LinkAnnx8.Text = "Success"
                 LinkAnnx8.ForeColor = Drawing.Color.Green
                 PB10.Visible = True
+                PB10.Image = SuccessImage(PB10)
             End If
 
         Catch ex As Exception
@@ -347,6 +349,7 @@ Partial Public Class MenuPage
                 LinkAnnx9.Text = "Success"
                 LinkAnnx9.ForeColor = Drawing.Color.Green
                 PB11.Visible = True
+                PB11.Image = SuccessImage(PB11)
             End If
 
         Catch ex As Exception
@@ -452,6 +455,7 @@ Partial Public Class MenuPage
                 LinkAnnx10.Text = "Success"
                 LinkAnnx10.ForeColor = Drawing.Color.Green
                 PB12.Visible = True
+                PB12.Image = SuccessImage(PB12)
             End If
 
         Catch ex As Exception
@@ -577,6 +581,7 @@ Partial Public Class MenuPage
                 LinkAnnx11.Text = "Success"
                 LinkAnnx11.ForeColor = Drawing.Color.Green
                 PB13.Visible = True
+                PB13.Image = SuccessImage(PB13)
             End If
 
         Catch ex As Exception

@@ -106,9 +106,10 @@ Partial Public Class MenuPage
                 LinkAnnx12.Enabled = False
                 LinkAnnx12.Text = "Success"
                 LinkAnnx12.ForeColor = Color.Green
-                ' On success only Visible is set, so the picture shown is whatever Image PB14
-                ' holds at that moment.
+                ' On success PB14 gets back its own image, in place of an ErrorImage left by an
+                ' earlier check.
                 PB14.Visible = True
+                PB14.Image = SuccessImage(PB14)
                 Exit Sub
             End If
         Catch ex As Exception
@@ -219,6 +220,7 @@ Partial Public Class MenuPage
                 LinkAnnx13.Text = "Success"
                 LinkAnnx13.ForeColor = Color.Green
                 PB15.Visible = True
+                PB15.Image = SuccessImage(PB15)
                 Exit Sub
             End If
         Catch ex As Exception
@@ -316,6 +318,7 @@ Partial Public Class MenuPage
                 LinkAnnx14.Text = "Success"
                 LinkAnnx14.ForeColor = Color.Green
                 PB16.Visible = True
+                PB16.Image = SuccessImage(PB16)
                 Exit Sub
             End If
         Catch ex As Exception
@@ -419,6 +422,7 @@ Partial Public Class MenuPage
                 LinkAnnx15.Text = "Success"
                 LinkAnnx15.ForeColor = Color.Green
                 PB17.Visible = True
+                PB17.Image = SuccessImage(PB17)
                 Exit Sub
             End If
         Catch ex As Exception
@@ -511,6 +515,7 @@ Partial Public Class MenuPage
                 LinkAnnx16.Text = "Success"
                 LinkAnnx16.ForeColor = Color.Green
                 PB18.Visible = True
+                PB18.Image = SuccessImage(PB18)
                 Exit Sub
             End If
         Catch ex As Exception

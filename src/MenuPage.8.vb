@@ -82,8 +82,8 @@ Partial Public Class MenuPage
                 LinkAnnx17.Enabled = True
                 LinkAnnx17.Text = "Remove Errors"
                 PB19.Visible = True
-                ' The box's ErrorImage is reused as the failure mark. The success branch only sets
-                ' Visible and leaves whatever image is already there.
+                ' The box's ErrorImage is reused as the failure mark. The success branch puts the
+                ' box's own image back.
                 PB19.Image = PB19.ErrorImage
                 Exit Sub
             Else
@@ -94,6 +94,7 @@ Partial Public Class MenuPage
                 LinkAnnx17.Text = "Success"
                 LinkAnnx17.ForeColor = Green
                 PB19.Visible = True
+                PB19.Image = SuccessImage(PB19)
             End If
 
 
@@ -175,6 +176,7 @@ Partial Public Class MenuPage
                 LinkAnnxA.Text = "Success"
                 LinkAnnxA.ForeColor = Green
                 PB20.Visible = True
+                PB20.Image = SuccessImage(PB20)
             End If
 
 
@@ -253,6 +255,7 @@ Partial Public Class MenuPage
                 LinkAnnxB.Text = "Success"
                 LinkAnnxB.ForeColor = Green
                 PB24.Visible = True
+                PB24.Image = SuccessImage(PB24)
             End If
 
 
@@ -327,6 +330,7 @@ Partial Public Class MenuPage
                 LinkAnnxC.Text = "Success"
                 LinkAnnxC.ForeColor = Green
                 PB23.Visible = True
+                PB23.Image = SuccessImage(PB23)
             End If
 
 
@@ -399,6 +403,7 @@ Partial Public Class MenuPage
                 Linkbranchdetail.Text = "Success"
                 Linkbranchdetail.ForeColor = Green
                 PB22.Visible = True
+                PB22.Image = SuccessImage(PB22)
             End If
 
 
@@ -488,5 +493,10 @@ Partial Public Class MenuPage
             MsgBox("An Error Occured in the application.Please check the data in your excel sheet.If the problem persist,please contact Commercial Taxes Department", MsgBoxStyle.Critical)
         End Try
     End Sub
+
+    ''' <summary>The image a sheet's status box shows on success: the one the form's designer gave it.</summary>
+    Private Function SuccessImage(ByVal Box As PictureBox) As Image
+        Return CType(New System.ComponentModel.ComponentResourceManager(GetType(MenuPage)).GetObject(Box.Name & ".Image"), Image)
+    End Function
 
 End Class

@@ -526,7 +526,7 @@ Module Validate
                 End If
 
                 If ColumnType(i) = "Number" Then
-                    ErrorMessage += FuncNumericChkWithMaxLen(FieldValue, CInt(ColumnLength(i - 1)), ColumnName(i))
+                    ErrorMessage += FuncNumericChkWithMaxLen(FieldValue, CInt(ColumnLength(i)), ColumnName(i))
                 End If
 
                 ' Rows whose ColumnLength is 0 are still checked but are left out of the XML. The
@@ -968,7 +968,7 @@ Module Validate
                     If CInt(Mid(Fieldvalue, 4, 2)) < 1 Or CInt(Mid(Fieldvalue, 4, 2)) > 12 Then
                         FuncError += " Invalid " & FieldName & ". Month must be between 1 and 12." & vbCrLf
                     End If
-                    If CInt(Mid(Fieldvalue, 1, 2)) < 1 Then
+                    If CInt(Mid(Fieldvalue, 7, 4)) < 1 Then
                         FuncError += " Invalid " & FieldName & ". Year is Wrong." & vbCrLf
                     End If
                     If Not IsDate(Fieldvalue) Then
@@ -1359,11 +1359,13 @@ Module Validate
         End If
 
         Excelcn.Open()
-
-        Excelcmd = New OleDbCommand(strSQL, Excelcn)
-        ExcelAdpt.SelectCommand = Excelcmd
-        ExcelAdpt.Fill(Exceltbl, "Data")
-        Excelcn.Close()
+        Try
+            Excelcmd = New OleDbCommand(strSQL, Excelcn)
+            ExcelAdpt.SelectCommand = Excelcmd
+            ExcelAdpt.Fill(Exceltbl, "Data")
+        Finally
+            Excelcn.Close()
+        End Try
 
         ' A DBNull cell becomes "" and gives False.
         If IIf(IsDBNull(Exceltbl.Tables("Data").Rows(0).Item(ColumnIndex)), "", Exceltbl.Tables("Data").Rows(0).Item(ColumnIndex)) = "MIVEZA" Then

@@ -69,6 +69,35 @@ Public Class ValidationTests
     End Sub
 
     <Fact>
+    Public Sub MissingSheetGivesMessage()
+        Dim messages As List(Of String) = AnsweringDialogs(Sub() Validated(Save(MainForm()), "lnkAnnexure6").Dispose())
+        Assert.StartsWith("An Error Occured in the application.", Assert.Single(messages))
+    End Sub
+
+    ''' <summary>A sheet first checked with a faulty last amount, then again once the workbook is corrected.</summary>
+    <Theory>
+    <InlineData("Annexure_7", "DealerTin,AssYear,Code,Column4,Amount", "Goods so,Goods sold,1500", "lnkAnnexure7", "PB9")>
+    <InlineData("Annexure_8", "DealerTin,AssYear,CommName,TaxRate,Saleturnover,TaxAmount", "Goods sold,5,1500,75", "lnkAnnexure8", "PB10")>
+    <InlineData("Annexure_9", "DealerTin,AssYear,CommName,TurnoverParticulars,TaxRate,Saleturnover,TaxAmount", "Goods sold,Sales,5,1500,75", "lnkAnnexure9", "PB11")>
+    <InlineData("Annexure_10", "DealerTin,AssYear,Code,Column4,Amount", "Goods,Goods sold,1500", "lnkAnnexure10", "PB12")>
+    <InlineData("Annexure_11", "DealerTin,AssYear,work_nature,Contact_no,Date,Received_Amount,Deduction_Allowed,composition_liable_Amount,Composition_Rate,Total_Composition_amount", "Building,Contract 7,15/06/2009,1500,100,1400,4,56", "lnkAnnexure11", "PB13")>
+    Public Sub CorrectedSheetLosesErrorImage(ByVal Name As String, ByVal Header As String, ByVal Values As String, ByVal Link As String, ByVal Box As String)
+        Dim headerRow As String() = (Header & ",MIVEZA,NICSO").Split(","c)
+        Dim good As String() = {Tin, Year}.Concat(Values.Split(","c)).ToArray()
+        Dim bad As String() = CType(good.Clone(), String())
+        bad(bad.Length - 1) = "7O"
+        Dim workbook As String = Save(Sheet(Name, headerRow, bad))
+        Using form As MenuPage = Validated(workbook, Link)
+            Dim status As PictureBox = Control(Of PictureBox)(form, Box)
+            Assert.Same(status.ErrorImage, status.Image)
+            Write(workbook, {Sheet(Name, headerRow, good)})
+            Click(Control(Of LinkLabel)(form, Link))
+            Assert.StartsWith("XML Files created at", form.lblerr.Text)
+            Assert.NotSame(status.ErrorImage, status.Image)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TinRules()
         TinGlobal = Tin
         Assert.Equal("", FuncTin(Tin, 11, "Dealer TIN"))
@@ -101,6 +130,7 @@ Public Class ValidationTests
         Assert.Contains("Month must be between 1 and 12.", FuncDate("31/13/2010", 10, "Date"))
         Assert.Contains("Day must be between 1 and 31.", FuncDate("32/01/2010", 10, "Date"))
         Assert.Contains(" Invalid Date." & vbCrLf, FuncDate("31/02/2010", 10, "Date"))
+        Assert.Contains("Year is Wrong.", FuncDate("15/06/0000", 10, "Date"))
     End Sub
 
     <Fact>
