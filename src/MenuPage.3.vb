@@ -1,4 +1,0 @@
-Partial Public Class MenuPage
-    Inherits System.Windows.Forms.Form
-
-End Class
