@@ -53,14 +53,14 @@ Partial Public Class MenuPage
             ' The output folders are created next to the workbook before validation. The error
             ' report goes to Form52BErrors and the XML goes to XML, so both must already exist
             ' when the check writes its output.
-            If CType(ReturnForm52B.Validate.fso1, IFileSystem3).FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                CType(ReturnForm52B.Validate.fso1, IFileSystem3).CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If CType(ReturnForm52B.Validate.fso1, IFileSystem3).FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                CType(ReturnForm52B.Validate.fso1, IFileSystem3).CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
-            If CType(ReturnForm52B.Validate.fso1, IFileSystem3).FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                CType(ReturnForm52B.Validate.fso1, IFileSystem3).CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
             'Check if valid file
@@ -159,14 +159,14 @@ Partial Public Class MenuPage
                 Exit Sub
             End If
 
-            If CType(ReturnForm52B.Validate.fso1, IFileSystem3).FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
-                CType(ReturnForm52B.Validate.fso1, IFileSystem3).CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\Form52BErrors")
             End If
-            If CType(ReturnForm52B.Validate.fso1, IFileSystem3).FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
-                CType(ReturnForm52B.Validate.fso1, IFileSystem3).CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\XML")
             End If
-            If CType(ReturnForm52B.Validate.fso1, IFileSystem3).FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
-                CType(ReturnForm52B.Validate.fso1, IFileSystem3).CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
+            If ReturnForm52B.Validate.fso1.FolderExists(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP") = False Then
+                ReturnForm52B.Validate.fso1.CreateFolder(System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName) & "\ZIP")
             End If
 
             'Check if valid file

@@ -4,19 +4,13 @@ Imports System.IO
 
 Namespace Scripting
 
-    Public Interface IFileSystem3
-        Function FolderExists(ByVal FolderSpec As String) As Boolean
-        Function CreateFolder(ByVal Path As String) As Object
-    End Interface
-
     Public Class FileSystemObject
-        Implements IFileSystem3
 
-        Public Function FolderExists(ByVal FolderSpec As String) As Boolean Implements IFileSystem3.FolderExists
+        Public Function FolderExists(ByVal FolderSpec As String) As Boolean
             Return Directory.Exists(FolderSpec)
         End Function
 
-        Public Function CreateFolder(ByVal Path As String) As Object Implements IFileSystem3.CreateFolder
+        Public Function CreateFolder(ByVal Path As String) As Object
             If Directory.Exists(Path) Then Throw New IOException("File already exists: " & Path)
             Return Directory.CreateDirectory(Path)
         End Function
