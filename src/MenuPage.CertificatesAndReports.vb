@@ -22,20 +22,20 @@ Partial Public Class MenuPage
         Dim oStore As New CAPICOM.Store
         Dim ocertstatus As CAPICOM.Certificate
         Dim list As Object = New List(Of ListItem)
-        Dim _RetThumbPrint As String, _RetSerialNo As String, _REtName As String
+        Dim _RetThumbPrint As String, _RetSerialNo As String, _RetName As String
         NewList.Add(New ListItem(0, "Select"))
 
         oStore.Open(CAPICOM.CAPICOM_STORE_LOCATION.CAPICOM_CURRENT_USER_STORE, "My", CAPICOM.CAPICOM_STORE_OPEN_MODE.CAPICOM_STORE_OPEN_READ_ONLY)
         For Each ocertstatus In oStore.Certificates
-            _REtName = String.Empty
+            _RetName = String.Empty
             _RetThumbPrint = String.Empty
             _RetSerialNo = String.Empty
             oCert = ocertstatus
 
-            _REtName = ocertstatus.GetInfo(CAPICOM.CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME)
+            _RetName = ocertstatus.GetInfo(CAPICOM.CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME)
             _RetThumbPrint = ocertstatus.Thumbprint.ToString()
             _RetSerialNo = ocertstatus.SerialNumber
-            NewList.Add(New ListItem(_RetSerialNo & "," & _RetThumbPrint, _REtName))
+            NewList.Add(New ListItem(_RetSerialNo & "," & _RetThumbPrint, _RetName))
         Next
         oStore.Close()
         Return NewList
@@ -60,7 +60,7 @@ Partial Public Class MenuPage
 
     Private Sub btnRptAck_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRptAck.Click
         Dim RptDataSet As DataSet
-        Dim SHA256KEY As String
+        Dim Hashvalue As String
         Dim Randomkey As String
         Dim ReceiptNo As Object
         Dim ClsReportObj As New Reports
@@ -80,9 +80,9 @@ Partial Public Class MenuPage
         Dim Result As String
         Randomkey = RandomNumber(100000, 999999).ToString()
         NFCUseriD = txtRptNFCID.Text
-        SHA256KEY = UCase(GetMD5Hash(LCase(GetMD5Hash(txtRptNFCpwd.Text + NFCUseriD)) + Randomkey))
+        Hashvalue = UCase(GetMD5Hash(LCase(GetMD5Hash(txtRptNFCpwd.Text + NFCUseriD)) + Randomkey))
         ReceiptNo = txtRptReceiptNo.Text
-        RptDataSet = FileUploadRef.FC_GetAckReceipt(ReceiptNo, NFCUseriD, SHA256KEY, Randomkey)
+        RptDataSet = FileUploadRef.FC_GetAckReceipt(ReceiptNo, NFCUseriD, Hashvalue, Randomkey)
         If Not RptDataSet.Tables.Contains("Data") Then
             MessageBox.Show("Records Not Found...!!!")
         Else
@@ -95,19 +95,19 @@ Partial Public Class MenuPage
 
     End Sub
 
-    Private Sub RadioButton2_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FCRC_RBMonth.CheckedChanged
+    Private Sub FCRC_RBMonth_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FCRC_RBMonth.CheckedChanged
         FC_ComboMonth.SelectedIndex = 0
         FC_ComboMonth.Enabled = True
         FC_ComboQuarter.Enabled = False
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FCRC_RBQuarter.CheckedChanged
+    Private Sub FCRC_RBQuarter_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FCRC_RBQuarter.CheckedChanged
         FC_ComboQuarter.SelectedIndex = 0
         FC_ComboMonth.Enabled = False
         FC_ComboQuarter.Enabled = True
     End Sub
 
-    Private Sub RadioButton3_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FCRC_RBYear.CheckedChanged
+    Private Sub FCRC_RBYear_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FCRC_RBYear.CheckedChanged
         FC_ComboMonth.SelectedIndex = 0
         FC_ComboQuarter.SelectedIndex = 0
         FC_ComboMonth.Enabled = False
@@ -137,7 +137,7 @@ Partial Public Class MenuPage
     End Sub
 
     Private Sub btn_registerdc_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_registerdc.Click
-        Dim SHA256KEY As String
+        Dim Hashvalue As String
         Dim Randomkey As String
         Dim CertSerialNumber As String
         Dim Company_Name As String
@@ -155,7 +155,7 @@ Partial Public Class MenuPage
         Else
             Randomkey = RandomNumber(100000, 999999).ToString()
 
-            SHA256KEY = UCase(GetMD5Hash(LCase(GetMD5Hash(txtDCPwd.Text + txt_tindr.Text)) + Randomkey))
+            Hashvalue = UCase(GetMD5Hash(LCase(GetMD5Hash(txtDCPwd.Text + txt_tindr.Text)) + Randomkey))
             If ComboBox4.SelectedIndex <> 0 Then
 
                 Dim NewList As Object = New List(Of ListItem)
@@ -198,7 +198,7 @@ Partial Public Class MenuPage
         ValidFromDate = cert_validFromDate.Month & "/" & cert_validFromDate.Day & "/" & cert_validFromDate.Year
         ValidToDate = cert_validToDate.Month & "/" & cert_validToDate.Day & "/" & cert_validToDate.Year
 
-        MsgBox(FileUploadRef.RegDigitalSign(txt_tindr.Text, SHA256KEY, Randomkey, Label39.Text, CertThumbPrint, FCUP_IssuerName, CertSerialNumber, ValidFromDate, ValidToDate, "", FCUP_Pk))
+        MsgBox(FileUploadRef.RegDigitalSign(txt_tindr.Text, Hashvalue, Randomkey, Label39.Text, CertThumbPrint, FCUP_IssuerName, CertSerialNumber, ValidFromDate, ValidToDate, "", FCUP_Pk))
         Exit Sub
     End Sub
 

@@ -71,7 +71,7 @@ Partial Public Class MenuPage
             Dim DigiSign As Boolean
             Dim SerialNumber As String
             Dim thumbprint As String
-            Dim a2 As String
+            Dim AlgoName As String
             Dim validFrom As DateTime
             Dim validto As DateTime
             Dim CurrName As String = String.Empty
@@ -97,7 +97,7 @@ Partial Public Class MenuPage
                             thumbprint = oCert.Thumbprint.ToString
                             SerialNumber = oCert.SerialNumber
                             IssueName = oCert.GetInfo(CAPICOM.CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_ISSUER_DNS_NAME)
-                            a2 = oCert.PublicKey.Algorithm.FriendlyName
+                            AlgoName = oCert.PublicKey.Algorithm.FriendlyName
                             SimpleName = oCert.GetInfo(CAPICOM.CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME)
 
                         End If
@@ -151,10 +151,10 @@ Partial Public Class MenuPage
                         Exit Sub
                     End If
 
-                    Dim b As String
-                    b = FileUploadRef.IsExistingReturnForm52(nodeRecs(0).ChildNodes(0).InnerText.Trim, nodeRecs(0).ChildNodes(1).InnerText.Trim, "Form52")
+                    Dim ExistingReturn As String
+                    ExistingReturn = FileUploadRef.IsExistingReturnForm52(nodeRecs(0).ChildNodes(0).InnerText.Trim, nodeRecs(0).ChildNodes(1).InnerText.Trim, "Form52")
 
-                    Dim words As Array = b.Split("~")
+                    Dim words As Array = ExistingReturn.Split("~")
                     If Trim(words.GetValue(1)) = "False" Then
                         ReturnResult = FileUploadRef.New_UploadEReturnFile_Form52(xmlDoc, salt, Hashvalue, ToolVersion, Trim(Me.txtPan.Text), "LOADFORM52BXMLFILE", "Form52BMain", DigiSign, thumbprint, SimpleName, SerialNumber)
                     ElseIf Trim(words.GetValue(1)) = "True" Then

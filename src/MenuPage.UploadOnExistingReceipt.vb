@@ -14,7 +14,7 @@ Partial Public Class MenuPage
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
 
-        Dim SplChar As String = String.Empty
+        Dim CurrName As String = String.Empty
 
         Dim XMLFold As String = String.Empty
         Dim XMLDOC_Form52BAnnexure1 As XmlDocument
@@ -72,8 +72,8 @@ Partial Public Class MenuPage
                     objMyStore.Open(CAPICOM_STORE_LOCATION.CAPICOM_CURRENT_USER_STORE, "My", CAPICOM_STORE_OPEN_MODE.CAPICOM_STORE_OPEN_READ_ONLY)
                     For Each objIterator In objMyStore.Certificates
                         objMyCertificate = objIterator
-                        SplChar = objIterator.GetInfo(CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME)
-                        If Trim(CmbPendingDigiSign.SelectedItem.text) = Trim(SplChar) And Trim(CmbPendingDigiSign.SelectedItem.value) = objIterator.SerialNumber & "," & objIterator.Thumbprint.ToString() Then
+                        CurrName = objIterator.GetInfo(CAPICOM_CERT_INFO_TYPE.CAPICOM_CERT_INFO_SUBJECT_SIMPLE_NAME)
+                        If Trim(CmbPendingDigiSign.SelectedItem.text) = Trim(CurrName) And Trim(CmbPendingDigiSign.SelectedItem.value) = objIterator.SerialNumber & "," & objIterator.Thumbprint.ToString() Then
                             ValidFromDate = objIterator.ValidFromDate.ToString()
                             ValidToDate = objIterator.ValidToDate.ToString()
                             ThumbPrint = objIterator.Thumbprint.ToString()
@@ -280,21 +280,21 @@ Partial Public Class MenuPage
         Dim Result_msg As String
         Dim XMLFilename As String = String.Empty
         Dim pan As String = String.Empty
-        Dim Res_Fu As String = ""
-        Dim RN As String
+        Dim Hashvalue As String = ""
+        Dim salt As String
         Try
             Dim rootNode As XmlElement = XMLDOC.DocumentElement()
 
             Dim rcd As XmlNodeList = rootNode.GetElementsByTagName("Record")
-            RN = RandomNumber(100000, 999999)
+            salt = RandomNumber(100000, 999999)
             If (lblIsValid.Text = "False" Or IsValid = False) Then
                 pan = rcd(0).ChildNodes(0).InnerText.Trim()
-                Res_Fu = UCase(GetMD5Hash(LCase(GetMD5Hash(IIf(String.IsNullOrEmpty(DealerPWD) = True, "", DealerPWD) & pan)) & RN))
+                Hashvalue = UCase(GetMD5Hash(LCase(GetMD5Hash(IIf(String.IsNullOrEmpty(DealerPWD) = True, "", DealerPWD) & pan)) & salt))
                 If GroupBoxFC.Visible = True Then
-                    Res_Fu = UCase(GetMD5Hash(LCase(GetMD5Hash(txtFCUP_UserId.Text & txtFCUP_Pwd.Text)) & RN))
+                    Hashvalue = UCase(GetMD5Hash(LCase(GetMD5Hash(txtFCUP_UserId.Text & txtFCUP_Pwd.Text)) & salt))
                 End If
             End If
-            Result_msg = FileUploadRef.New_UploadRemXmlFile_Form52(XMLDOC, Trim(RcptNo), TableName, ColumnName, ToolVersion, IIf(String.IsNullOrEmpty(Res_Fu) = True, "-", Res_Fu), RN, lblIsValid.Text, IsDigitallySigned, ThumbPrint, CN, SerialNo)
+            Result_msg = FileUploadRef.New_UploadRemXmlFile_Form52(XMLDOC, Trim(RcptNo), TableName, ColumnName, ToolVersion, IIf(String.IsNullOrEmpty(Hashvalue) = True, "-", Hashvalue), salt, lblIsValid.Text, IsDigitallySigned, ThumbPrint, CN, SerialNo)
             UploadXMLFiles = ">> " + SheetName + " : " + Result_msg + vbCrLf
 
             If UCase(Result_msg) = "SUCCESS" Then
