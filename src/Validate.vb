@@ -1397,28 +1397,28 @@ Module Validate
     Public Function ValidateExcelData(ByVal XMLPath As String) As Boolean
 
         Dim ds As System.Data.DataSet = New System.Data.DataSet
-        Dim dt1 As DataTable = New DataTable
-        Dim dt2 As DataTable = New DataTable
-        Dim dt3 As DataTable = New DataTable
-        Dim dt4 As DataTable = New DataTable
-        Dim dt5 As DataTable = New DataTable
-        Dim dt6 As DataTable = New DataTable
-        Dim dt7 As DataTable = New DataTable
-        Dim dt8 As DataTable = New DataTable
-        Dim dt9 As DataTable = New DataTable
-        Dim dt10 As DataTable = New DataTable
-        Dim dt11 As DataTable = New DataTable
-        Dim dt12 As DataTable = New DataTable
-        Dim dt13 As DataTable = New DataTable
-        Dim dt14 As DataTable = New DataTable
-        Dim dt15 As DataTable = New DataTable
-        Dim dt16 As DataTable = New DataTable
-        Dim dt17 As DataTable = New DataTable
-        Dim dt18 As DataTable = New DataTable
-        Dim dt19 As DataTable = New DataTable
-        Dim dt20 As DataTable = New DataTable
-        Dim dt21 As DataTable = New DataTable
-        Dim dt22 As DataTable = New DataTable
+        Dim MainFormTable As DataTable = New DataTable
+        Dim Annexure1Table As DataTable = New DataTable
+        Dim Annexure2Table As DataTable = New DataTable
+        Dim Annexure3Table As DataTable = New DataTable
+        Dim Annexure4Table As DataTable = New DataTable
+        Dim Annexure5Table As DataTable = New DataTable
+        Dim Annexure6Table As DataTable = New DataTable
+        Dim Annexure7Table As DataTable = New DataTable
+        Dim Annexure8Table As DataTable = New DataTable
+        Dim Annexure9Table As DataTable = New DataTable
+        Dim Annexure10Table As DataTable = New DataTable
+        Dim Annexure11Table As DataTable = New DataTable
+        Dim Annexure12Table As DataTable = New DataTable
+        Dim Annexure13Table As DataTable = New DataTable
+        Dim Annexure14Table As DataTable = New DataTable
+        Dim Annexure15Table As DataTable = New DataTable
+        Dim Annexure16Table As DataTable = New DataTable
+        Dim Annexure17Table As DataTable = New DataTable
+        Dim AnnexureATable As DataTable = New DataTable
+        Dim AnnexureBTable As DataTable = New DataTable
+        Dim AnnexureCTable As DataTable = New DataTable
+        Dim BranchDetailTable As DataTable = New DataTable
 
 
         Dim _dir As DirectoryInfo = New DirectoryInfo(Trim(XMLPath))
@@ -1449,14 +1449,14 @@ Module Validate
                 ds.Clear()
                 ds.Dispose()
                 ds.ReadXml(XMLPath & "\Form52BMainForm.xml")
-                dt1 = ds.Tables(0).Copy
+                MainFormTable = ds.Tables(0).Copy
             End If
             If UCase(file.Name) = UCase("Form52BAnnexure1.XML") Then
                 ds = New Data.DataSet
                 ds.Clear()
                 ds.Dispose()
                 ds.ReadXml(XMLPath & "\Form52BAnnexure1.xml")
-                dt2 = ds.Tables(0).Copy
+                Annexure1Table = ds.Tables(0).Copy
             End If
             If UCase(file.Name) = UCase("Form52BAnnexure2.XML") Then
                 ds = New Data.DataSet
@@ -1464,7 +1464,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure2.xml")
-                dt3 = ds.Tables(0).Copy
+                Annexure2Table = ds.Tables(0).Copy
 
             End If
             If UCase(file.Name) = UCase("Form52BAnnexure3.XML") Then
@@ -1473,7 +1473,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure3.xml")
-                dt4 = ds.Tables(0).Copy
+                Annexure3Table = ds.Tables(0).Copy
 
             End If
             If UCase(file.Name) = UCase("Form52BAnnexure4.XML") Then
@@ -1482,7 +1482,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure4.xml")
-                dt5 = ds.Tables(0).Copy
+                Annexure4Table = ds.Tables(0).Copy
 
             End If
 
@@ -1492,7 +1492,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure5.xml")
-                dt6 = ds.Tables(0).Copy
+                Annexure5Table = ds.Tables(0).Copy
 
             End If
 
@@ -1503,7 +1503,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure6.xml")
-                dt7 = ds.Tables(0).Copy
+                Annexure6Table = ds.Tables(0).Copy
 
             End If
 
@@ -1513,7 +1513,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure7.xml")
-                dt8 = ds.Tables(0).Copy
+                Annexure7Table = ds.Tables(0).Copy
 
             End If
 
@@ -1523,7 +1523,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure8.xml")
-                dt9 = ds.Tables(0).Copy
+                Annexure8Table = ds.Tables(0).Copy
 
             End If
             If UCase(file.Name) = UCase("Form52BAnnexure9.XML") Then
@@ -1532,7 +1532,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure9.xml")
-                dt10 = ds.Tables(0).Copy
+                Annexure9Table = ds.Tables(0).Copy
 
             End If
 
@@ -1542,7 +1542,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure10.xml")
-                dt11 = ds.Tables(0).Copy
+                Annexure10Table = ds.Tables(0).Copy
 
             End If
 
@@ -1552,7 +1552,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure11.xml")
-                dt12 = ds.Tables(0).Copy
+                Annexure11Table = ds.Tables(0).Copy
 
             End If
 
@@ -1562,7 +1562,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure12.xml")
-                dt13 = ds.Tables(0).Copy
+                Annexure12Table = ds.Tables(0).Copy
 
             End If
             If UCase(file.Name) = UCase("Form52BAnnexure13.XML") Then
@@ -1571,7 +1571,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure13.xml")
-                dt14 = ds.Tables(0).Copy
+                Annexure13Table = ds.Tables(0).Copy
 
             End If
 
@@ -1581,7 +1581,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure14.xml")
-                dt15 = ds.Tables(0).Copy
+                Annexure14Table = ds.Tables(0).Copy
 
             End If
 
@@ -1592,7 +1592,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure15.xml")
-                dt16 = ds.Tables(0).Copy
+                Annexure15Table = ds.Tables(0).Copy
 
             End If
 
@@ -1603,7 +1603,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure16.xml")
-                dt17 = ds.Tables(0).Copy
+                Annexure16Table = ds.Tables(0).Copy
 
             End If
 
@@ -1614,7 +1614,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexure17.xml")
-                dt18 = ds.Tables(0).Copy
+                Annexure17Table = ds.Tables(0).Copy
 
             End If
 
@@ -1625,7 +1625,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexureA.xml")
-                dt19 = ds.Tables(0).Copy
+                AnnexureATable = ds.Tables(0).Copy
 
             End If
 
@@ -1635,7 +1635,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexureB.xml")
-                dt20 = ds.Tables(0).Copy
+                AnnexureBTable = ds.Tables(0).Copy
 
             End If
 
@@ -1646,7 +1646,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BAnnexureC.xml")
-                dt21 = ds.Tables(0).Copy
+                AnnexureCTable = ds.Tables(0).Copy
 
             End If
 
@@ -1657,7 +1657,7 @@ Module Validate
                 ds.Dispose()
 
                 ds.ReadXml(XMLPath & "\Form52BBranchDetail.xml")
-                dt22 = ds.Tables(0).Copy
+                BranchDetailTable = ds.Tables(0).Copy
 
             End If
 
@@ -1665,151 +1665,151 @@ Module Validate
 
         ' With no main form, strTinZIP and strYearZIP stay empty, so every other sheet present is
         ' also reported as not matching.
-        If dt1.Rows.Count = 0 Then
+        If MainFormTable.Rows.Count = 0 Then
             strMsg = strMsg + ">> Main Form is Mandatory to upload" & vbCrLf
             MsgBox(strMsg)
             ValidateExcelData = False
         End If
 
 
-        If dt1.Rows.Count > 0 Then
+        If MainFormTable.Rows.Count > 0 Then
 
             ' Item(0) and Item(1) are the first two elements written into the main form's record.
             ' The main form's first two rows with a nonzero ColumnLength must therefore be the TIN
             ' and the assessment year. The comparisons below are exact string matches, so they
             ' rely on the zero padding done when each XML was written.
-            strTinZIP = Trim(dt1.Rows(0).Item(0).ToString)
-            strYearZIP = Trim(dt1.Rows(0).Item(1).ToString)
+            strTinZIP = Trim(MainFormTable.Rows(0).Item(0).ToString)
+            strYearZIP = Trim(MainFormTable.Rows(0).Item(1).ToString)
         End If
-        If dt2.Rows.Count > 0 Then
+        If Annexure1Table.Rows.Count > 0 Then
             ' Only each sheet's first record is compared here. Later rows were matched against
             ' that first record during the sheet check: by FuncYear for every AYear column, and by
             ' FuncTin only for a column named "Dealer TIN".
-            If Not dt2.Rows(0).Item(0).ToString = strTinZIP Or Not dt2.Rows(0).Item(1).ToString = strYearZIP Then
+            If Not Annexure1Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure1Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure1 Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt3.Rows.Count > 0 Then
-            If Not dt3.Rows(0).Item(0).ToString = strTinZIP Or Not dt3.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure2Table.Rows.Count > 0 Then
+            If Not Annexure2Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure2Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure2  Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
 
-        If dt4.Rows.Count > 0 Then
-            If Not dt4.Rows(0).Item(0).ToString = strTinZIP Or Not dt4.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure3Table.Rows.Count > 0 Then
+            If Not Annexure3Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure3Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year   in Annexure-3 Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt5.Rows.Count > 0 Then
-            If Not dt5.Rows(0).Item(0).ToString = strTinZIP Or Not dt5.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure4Table.Rows.Count > 0 Then
+            If Not Annexure4Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure4Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-4 Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt6.Rows.Count > 0 Then
-            If Not dt6.Rows(0).Item(0).ToString = strTinZIP Or Not dt6.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure5Table.Rows.Count > 0 Then
+            If Not Annexure5Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure5Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-5 Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt7.Rows.Count > 0 Then
-            If Not dt7.Rows(0).Item(0).ToString = strTinZIP Or Not dt7.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure6Table.Rows.Count > 0 Then
+            If Not Annexure6Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure6Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year in Annexure-6 Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt8.Rows.Count > 0 Then
-            If Not dt8.Rows(0).Item(0).ToString = strTinZIP Or Not dt8.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure7Table.Rows.Count > 0 Then
+            If Not Annexure7Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure7Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year in Annexure-7 Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt9.Rows.Count > 0 Then
-            If Not dt9.Rows(0).Item(0).ToString = strTinZIP Or Not dt9.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure8Table.Rows.Count > 0 Then
+            If Not Annexure8Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure8Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year in Annexure-8a Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
 
-        If dt10.Rows.Count > 0 Then
-            If Not dt10.Rows(0).Item(0).ToString = strTinZIP Or Not dt10.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure9Table.Rows.Count > 0 Then
+            If Not Annexure9Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure9Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year in Annexure-8b Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt11.Rows.Count > 0 Then
-            If Not dt11.Rows(0).Item(0).ToString = strTinZIP Or Not dt11.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure10Table.Rows.Count > 0 Then
+            If Not Annexure10Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure10Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year in Annexure-8c Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt12.Rows.Count > 0 Then
-            If Not dt12.Rows(0).Item(0).ToString = strTinZIP Or Not dt12.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure11Table.Rows.Count > 0 Then
+            If Not Annexure11Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure11Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt13.Rows.Count > 0 Then
-            If Not dt13.Rows(0).Item(0).ToString = strTinZIP Or Not dt13.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure12Table.Rows.Count > 0 Then
+            If Not Annexure12Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure12Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt14.Rows.Count > 0 Then
-            If Not dt14.Rows(0).Item(0).ToString = strTinZIP Or Not dt14.Rows(0).Item(1).ToString = strYearZIP Then
-                strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
-                ValidateExcelData = False
-            End If
-        End If
-
-        If dt15.Rows.Count > 0 Then
-            If Not dt15.Rows(0).Item(0).ToString = strTinZIP Or Not dt15.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure13Table.Rows.Count > 0 Then
+            If Not Annexure13Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure13Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
 
-        If dt16.Rows.Count > 0 Then
-            If Not dt16.Rows(0).Item(0).ToString = strTinZIP Or Not dt16.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure14Table.Rows.Count > 0 Then
+            If Not Annexure14Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure14Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt17.Rows.Count > 0 Then
-            If Not dt17.Rows(0).Item(0).ToString = strTinZIP Or Not dt17.Rows(0).Item(1).ToString = strYearZIP Then
+
+        If Annexure15Table.Rows.Count > 0 Then
+            If Not Annexure15Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure15Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt18.Rows.Count > 0 Then
-            If Not dt18.Rows(0).Item(0).ToString = strTinZIP Or Not dt18.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure16Table.Rows.Count > 0 Then
+            If Not Annexure16Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure16Table.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt19.Rows.Count > 0 Then
-            If Not dt19.Rows(0).Item(0).ToString = strTinZIP Or Not dt19.Rows(0).Item(1).ToString = strYearZIP Then
+        If Annexure17Table.Rows.Count > 0 Then
+            If Not Annexure17Table.Rows(0).Item(0).ToString = strTinZIP Or Not Annexure17Table.Rows(0).Item(1).ToString = strYearZIP Then
+                strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-8d Sheet does not Match with Main Form." & vbCrLf
+                ValidateExcelData = False
+            End If
+        End If
+        If AnnexureATable.Rows.Count > 0 Then
+            If Not AnnexureATable.Rows(0).Item(0).ToString = strTinZIP Or Not AnnexureATable.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-A Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt20.Rows.Count > 0 Then
-            If Not dt20.Rows(0).Item(0).ToString = strTinZIP Or Not dt20.Rows(0).Item(1).ToString = strYearZIP Then
+        If AnnexureBTable.Rows.Count > 0 Then
+            If Not AnnexureBTable.Rows(0).Item(0).ToString = strTinZIP Or Not AnnexureBTable.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-B Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt21.Rows.Count > 0 Then
-            If Not dt21.Rows(0).Item(0).ToString = strTinZIP Or Not dt21.Rows(0).Item(1).ToString = strYearZIP Then
+        If AnnexureCTable.Rows.Count > 0 Then
+            If Not AnnexureCTable.Rows(0).Item(0).ToString = strTinZIP Or Not AnnexureCTable.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year  in Annexure-C Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
         End If
-        If dt22.Rows.Count > 0 Then
-            If Not dt22.Rows(0).Item(0).ToString = strTinZIP Or Not dt22.Rows(0).Item(1).ToString = strYearZIP Then
+        If BranchDetailTable.Rows.Count > 0 Then
+            If Not BranchDetailTable.Rows(0).Item(0).ToString = strTinZIP Or Not BranchDetailTable.Rows(0).Item(1).ToString = strYearZIP Then
                 strMsg = strMsg + ">> Tin Number/Assessment Year in BranchDetail Sheet does not Match with Main Form." & vbCrLf
                 ValidateExcelData = False
             End If
