@@ -25,13 +25,10 @@ Partial Public Class MenuPage
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
-            ' Skipped when called from the finalizer, where disposing is False.
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
         Finally
-            ' Kept in Finally so the base form still releases its resources if disposing the
-            ' components throws.
             MyBase.Dispose(disposing)
         End Try
     End Sub

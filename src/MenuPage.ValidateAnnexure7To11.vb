@@ -22,7 +22,7 @@ Partial Public Class MenuPage
         Dim DataTypeList As ArrayList
         Dim ValDataList As ArrayList
         Try
-            ' ReturnForm52B.Validate.fso1 is shared with Validate. A fresh object is set on every click before
+            ' Validate.fso1 is shared with Validate. A fresh object is set on every click before
             ' the folder checks below use it.
             ReturnForm52B.Validate.fso1 = New Scripting.FileSystemObject
             ' Only the file name is compared, upper-cased, so any folder and any letter case pass.

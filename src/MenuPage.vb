@@ -14,11 +14,6 @@ Partial Public Class MenuPage
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    ''' <summary>
-    ''' Handles clauses attach to WithEvents fields by name. Renaming one of these fields, or
-    ''' dropping WithEvents, detaches any handler bound to it. Assigning a new control to the field
-    ''' moves the handlers from the old control to the new one.
-    ''' </summary>
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
     Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
     Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
@@ -77,10 +72,6 @@ Partial Public Class MenuPage
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
     Friend WithEvents Label20 As System.Windows.Forms.Label
-    ''' <summary>
-    ''' A Windows Forms Timer raises Tick on the UI thread, so its handler can update labels and
-    ''' text boxes directly. A long-running Tick handler freezes the form for as long as it runs.
-    ''' </summary>
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents Label22 As System.Windows.Forms.Label
     Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
@@ -113,10 +104,6 @@ Partial Public Class MenuPage
     Friend WithEvents lnkFCUP_PrintReport As System.Windows.Forms.LinkLabel
     Friend WithEvents lblFCRC_receiptNo As System.Windows.Forms.Label
     Friend WithEvents Label79 As System.Windows.Forms.Label
-    ''' <summary>
-    ''' The same shared-container rule applies to this Yes/No pair. Both start unchecked unless
-    ''' Checked is set, so code reading them must handle neither being selected.
-    ''' </summary>
     Friend WithEvents FCRC_RBDigitisedYes As System.Windows.Forms.RadioButton
     Friend WithEvents FCRC_RBDigitisedNo As System.Windows.Forms.RadioButton
     Friend WithEvents GroupBox_FCRCDigitised As System.Windows.Forms.GroupBox
@@ -178,34 +165,17 @@ Partial Public Class MenuPage
     Friend WithEvents PB23 As System.Windows.Forms.PictureBox
     Friend WithEvents PB24 As System.Windows.Forms.PictureBox
 
-    ''' <summary>
-    ''' Dim at class level declares Private instance fields. Their values last as long as this form
-    ''' instance, so one event handler can see what an earlier handler left in them.
-    ''' </summary>
     Dim DBConnection As String
     Dim SQL As String
     Dim widthX As Single
-    ''' <summary>
-    ''' Graphics and Font wrap GDI handles. Whoever creates the objects stored in g and fo is
-    ''' responsible for disposing them, since a field reference alone does not release them.
-    ''' </summary>
     Dim g As Drawing.Graphics
     Dim xmlst As String
     Dim fo As Drawing.Font
     Dim strScroll As String
     Dim strwidth As SizeF
     Dim douX As Double
-    ''' <summary>
-    ''' A Const is implicitly Shared and its value is copied into every assembly that reads it at
-    ''' compile time. After changing this text, rebuild any other project that uses
-    ''' MenuPage.ToolVersion, or it keeps the old literal.
-    ''' </summary>
     Public Const ToolVersion As String = "TOOL5.0"
 
-    ''' <summary>
-    ''' These are WithEvents fields of types declared in this same namespace, so they follow the
-    ''' same Handles binding rule as the designer controls above.
-    ''' </summary>
     Friend WithEvents ConnectQualityView1 As ReturnForm52B.ConnectQualityView
     Friend WithEvents ConnectStateView1 As ReturnForm52B.ConnectStateView
 End Class
