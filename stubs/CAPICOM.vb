@@ -4,7 +4,7 @@
 Imports System.Security.Cryptography
 Imports System.Security.Cryptography.X509Certificates
 
-Namespace CAPICOM
+Namespace Global.CAPICOM
 
     Public Enum CAPICOM_STORE_LOCATION
         CAPICOM_CURRENT_USER_STORE = 2

@@ -2,7 +2,7 @@
 ' outside Windows: the folder and text-file members the program calls, over System.IO.
 Imports System.IO
 
-Namespace Scripting
+Namespace Global.Scripting
 
     Public Class FileSystemObject
 
